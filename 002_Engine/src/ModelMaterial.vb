@@ -70,31 +70,39 @@ Public Class ModelMaterial
 	End Property
 
 	'TextureMaps
+	Private ReadOnly _Diffuse1Map As New TextureUnit
+	Private ReadOnly _Diffuse2Map As New TextureUnit
+	Private ReadOnly _SpecularMap As New TextureUnit
+	Private ReadOnly _NormalMap As New TextureUnit
+	Private ReadOnly _EnvironmentMap As New TextureUnit
+
 	Public ReadOnly Property Diffuse1Map As TextureUnit
 		Get
+			Return _Diffuse1Map
 		End Get
 	End Property
 
 	Public ReadOnly Property Diffuse2Map As TextureUnit
 		Get
+			Return _Diffuse2Map
 		End Get
 	End Property
 
 	Public ReadOnly Property SpecularMap As TextureUnit
 		Get
-
+			Return _SpecularMap
 		End Get
 	End Property
 
 	Public ReadOnly Property NormalMap As TextureUnit
 		Get
-
+			Return _NormalMap
 		End Get
 	End Property
 
 	Public ReadOnly Property EnvironmentMap As TextureUnit
 		Get
-
+			Return _EnvironmentMap
 		End Get
 	End Property
 End Class

@@ -13,6 +13,13 @@ Partial Public Class StandardFX
     'Compiled effect code read out of the containing assembly
     Private Shared effectCode As Byte()
 
+    Shared Sub New()
+        Using stream = GetType(StandardFX).Assembly.GetManifestResourceStream("Engine.StandardFX.fx"), code As New IO.MemoryStream
+            stream.CopyTo(code)
+            effectCode = code.ToArray()
+        End Using
+    End Sub
+
 #Region " Effect Parameters "
 
     ''' <summary>

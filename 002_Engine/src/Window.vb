@@ -75,13 +75,19 @@ Partial Public Class Window
 	End Sub
 
 	Public Sub AddComponent(name As String, comp As Core.IBaseComponent) Implements Core.IBaseContainer.AddComponent
-		Throw New NotImplementedException()
+		If (comp Is Nothing) Then
+			Return
+		End If
+
+		AddComponent(comp)
+		_names(name) = comp
 	End Sub
 
 	Public Sub Clear() Implements Core.IBaseContainer.Clear
 		' The list is emptied before the root is reset, so the Root setter adds nothing, because
 		' AddComponent ignores Nothing.
 		_components.Clear()
+		_names.Clear()
 		Me.Root = Nothing
 	End Sub
 
@@ -96,7 +102,11 @@ Partial Public Class Window
 	End Sub
 
 	Public Sub RemoveComponent(name As String) Implements Core.IBaseContainer.RemoveComponent
-		Throw New NotImplementedException()
+		Dim comp As Core.IBaseComponent = Nothing
+		If _names.TryGetValue(name, comp) Then
+			_names.Remove(name)
+			_components.Remove(comp)
+		End If
 	End Sub
 
 	Public ReadOnly Property Components() As System.Collections.Generic.IEnumerable(Of Core.IBaseComponent) Implements Core.IBaseContainer.Components
@@ -106,4 +116,6 @@ Partial Public Class Window
 	End Property
 
 	Private _components As New List(Of Core.IBaseComponent)
+	Private _names As New Dictionary(Of String, Core.IBaseComponent)
+	Private _root As ControlContainer
 End Class

@@ -104,7 +104,10 @@ Public Class XmlContext
     End Sub
 
     Public Overrides Sub Write(ByVal member As String, ByVal value As Microsoft.Xna.Framework.Matrix)
-
+        currentElement.SetAttributeValue(member, value.M11.ToString(culture) & " ; " & value.M12.ToString(culture) & " ; " & value.M13.ToString(culture) & " ; " & value.M14.ToString(culture) & " ; " & _
+                                                             value.M21.ToString(culture) & " ; " & value.M22.ToString(culture) & " ; " & value.M23.ToString(culture) & " ; " & value.M24.ToString(culture) & " ; " & _
+                                                             value.M31.ToString(culture) & " ; " & value.M32.ToString(culture) & " ; " & value.M33.ToString(culture) & " ; " & value.M34.ToString(culture) & " ; " & _
+                                                             value.M41.ToString(culture) & " ; " & value.M42.ToString(culture) & " ; " & value.M43.ToString(culture) & " ; " & value.M44.ToString(culture))
     End Sub
 
     ''' <summary>
@@ -159,7 +162,26 @@ Public Class XmlContext
     End Sub
 
     Public Overrides Sub Write(ByVal member As String, ByVal value As System.Collections.Generic.IEnumerable(Of Boolean))
+        WriteSet(Of Boolean)(member, value, Sub(item) Write("Value", item))
+    End Sub
 
+    ''' <summary>
+    ''' A value set is a child element named after the member with IsArray, holding one Item
+    ''' element per value in order; each value is written as the Item's Value attribute.
+    ''' </summary>
+    Private Sub WriteSet(Of T)(ByVal member As String, ByVal values As System.Collections.Generic.IEnumerable(Of T), ByVal writeValue As Action(Of T))
+        Dim element As New XElement(member)
+        element.SetAttributeValue("IsArray", True)
+        currentElement.Add(element)
+
+        Dim earlier As XElement = currentElement
+        For Each value In values
+            Dim child As New XElement("Item")
+            element.Add(child)
+            currentElement = child
+            writeValue(value)
+        Next
+        currentElement = earlier
     End Sub
 
     ''' <summary>
@@ -185,70 +207,76 @@ Public Class XmlContext
     End Sub
 
     Public Overrides Sub Write(ByVal member As String, ByVal value As System.Collections.Generic.IEnumerable(Of Double))
-
+        WriteSet(Of Double)(member, value, Sub(item) Write("Value", item))
     End Sub
 
     Public Overrides Sub Write(ByVal member As String, ByVal value As System.Collections.Generic.IEnumerable(Of Integer))
-
+        WriteSet(Of Integer)(member, value, Sub(item) Write("Value", item))
     End Sub
 
     Public Overrides Sub Write(ByVal member As String, ByVal value As System.Collections.Generic.IEnumerable(Of Long))
-
+        WriteSet(Of Long)(member, value, Sub(item) Write("Value", item))
     End Sub
 
     Public Overrides Sub Write(ByVal member As String, ByVal value As System.Collections.Generic.IEnumerable(Of Microsoft.Xna.Framework.BoundingBox))
-
+        WriteSet(Of BoundingBox)(member, value, Sub(item) Write("Value", item))
     End Sub
 
     Public Overrides Sub Write(ByVal member As String, ByVal value As System.Collections.Generic.IEnumerable(Of Microsoft.Xna.Framework.BoundingSphere))
-
+        WriteSet(Of BoundingSphere)(member, value, Sub(item) Write("Value", item))
     End Sub
 
     Public Overrides Sub Write(ByVal member As String, ByVal value As System.Collections.Generic.IEnumerable(Of Microsoft.Xna.Framework.Graphics.Color))
-
+        WriteSet(Of Color)(member, value, Sub(item) Write("Value", item))
     End Sub
 
     Public Overrides Sub Write(ByVal member As String, ByVal value As System.Collections.Generic.IEnumerable(Of Microsoft.Xna.Framework.Matrix))
-
+        WriteSet(Of Matrix)(member, value, Sub(item) Write("Value", item))
     End Sub
 
     Public Overrides Sub Write(ByVal member As String, ByVal value As System.Collections.Generic.IEnumerable(Of Microsoft.Xna.Framework.Plane))
-
+        WriteSet(Of Plane)(member, value, Sub(item) Write("Value", item))
     End Sub
 
     Public Overrides Sub Write(ByVal member As String, ByVal value As System.Collections.Generic.IEnumerable(Of Microsoft.Xna.Framework.Point))
-
+        WriteSet(Of Point)(member, value, Sub(item) Write("Value", item))
     End Sub
 
     Public Overrides Sub Write(ByVal member As String, ByVal value As System.Collections.Generic.IEnumerable(Of Microsoft.Xna.Framework.Rectangle))
-
+        WriteSet(Of Rectangle)(member, value, Sub(item) Write("Value", item))
     End Sub
 
     Public Overrides Sub Write(ByVal member As String, ByVal value As System.Collections.Generic.IEnumerable(Of Microsoft.Xna.Framework.Vector2))
-
+        WriteSet(Of Vector2)(member, value, Sub(item) Write("Value", item))
     End Sub
 
     Public Overrides Sub Write(ByVal member As String, ByVal value As System.Collections.Generic.IEnumerable(Of Microsoft.Xna.Framework.Vector3))
-
+        WriteSet(Of Vector3)(member, value, Sub(item) Write("Value", item))
     End Sub
 
     Public Overrides Sub Write(ByVal member As String, ByVal value As System.Collections.Generic.IEnumerable(Of Microsoft.Xna.Framework.Vector4))
-
+        WriteSet(Of Vector4)(member, value, Sub(item) Write("Value", item))
     End Sub
     Public Overrides Sub Write(ByVal member As String, ByVal value As System.Collections.Generic.IEnumerable(Of Single))
-
+        WriteSet(Of Single)(member, value, Sub(item) Write("Value", item))
     End Sub
 
     Public Overrides Sub Write(ByVal member As String, ByVal value As System.Collections.Generic.IEnumerable(Of String))
-
+        WriteSet(Of String)(member, value, Sub(item) Write("Value", item))
     End Sub
 
     Public Overrides Sub Write(ByVal member As String, ByVal value As System.Collections.Generic.IEnumerable(Of System.Xml.Linq.XElement))
-
+        Dim element As New XElement(member)
+        element.SetAttributeValue("IsArray", True)
+        For Each item In value
+            element.Add(New XElement(item))
+        Next
+        currentElement.Add(element)
     End Sub
 
     Public Overrides Sub Write(ByVal member As String, ByVal value As System.Xml.Linq.XElement)
-
+        ' A copy goes inside a child element named after the member; ReadXElement returns it.
+        currentElement.Add(New XElement(member, New XElement(value)))
     End Sub
 
 #End Region
@@ -352,6 +380,31 @@ Public Class XmlContext
 
 #Region "Reading"
 
+    ''' <summary>
+    ''' Splits a value written in the " ; " layout into its trimmed parts.
+    ''' </summary>
+    Private Function ReadParts(ByVal member As String) As String()
+        Return (From part In currentElement.Attribute(member).Value.Split(";"c) Select part.Trim).ToArray
+    End Function
+
+    Private Function ReadSingles(ByVal member As String) As Single()
+        Return (From part In ReadParts(member) Select Single.Parse(part, culture)).ToArray
+    End Function
+
+    ''' <summary>
+    ''' Reads each Item of a value set written by WriteSet, in document order.
+    ''' </summary>
+    Private Function ReadSet(Of T)(ByVal member As String, ByVal readValue As Func(Of String, T)) As System.Collections.Generic.IEnumerable(Of T)
+        Dim list As New List(Of T)
+        Dim earlier As XElement = currentElement
+        For Each child In currentElement.Element(member).Elements
+            currentElement = child
+            list.Add(readValue("Value"))
+        Next
+        currentElement = earlier
+        Return list
+    End Function
+
     Public Overrides Function ReadBoolean(ByVal member As String) As Boolean
         ' Boolean.Parse ignores case, so the "True" and "False" written by Write read back
         ' directly.
@@ -380,11 +433,13 @@ Public Class XmlContext
     End Function
 
     Public Overrides Function ReadBoundingBox(ByVal member As String) As Microsoft.Xna.Framework.BoundingBox
-
+        Dim v() As Single = ReadSingles(member)
+        Return New BoundingBox(New Vector3(v(0), v(1), v(2)), New Vector3(v(3), v(4), v(5)))
     End Function
 
     Public Overrides Function ReadBoundingSphere(ByVal member As String) As Microsoft.Xna.Framework.BoundingSphere
-
+        Dim v() As Single = ReadSingles(member)
+        Return New BoundingSphere(New Vector3(v(0), v(1), v(2)), v(3))
     End Function
 
     Public Overrides Function ReadColor(ByVal member As String) As Microsoft.Xna.Framework.Graphics.Color
@@ -398,35 +453,42 @@ Public Class XmlContext
     End Function
 
     Public Overrides Function ReadMatrix(ByVal member As String) As Microsoft.Xna.Framework.Matrix
-
+        Dim v() As Single = ReadSingles(member)
+        Return New Matrix(v(0), v(1), v(2), v(3), v(4), v(5), v(6), v(7), v(8), v(9), v(10), v(11), v(12), v(13), v(14), v(15))
     End Function
 
     Public Overrides Function ReadPlane(ByVal member As String) As Microsoft.Xna.Framework.Plane
-
+        Dim v() As Single = ReadSingles(member)
+        Return New Plane(New Vector3(v(0), v(1), v(2)), v(3))
     End Function
 
     Public Overrides Function ReadPoint(ByVal member As String) As Microsoft.Xna.Framework.Point
-
+        Dim values() As String = ReadParts(member)
+        Return New Point(Integer.Parse(values(0), culture), Integer.Parse(values(1), culture))
     End Function
 
     Public Overrides Function ReadRectangle(ByVal member As String) As Microsoft.Xna.Framework.Rectangle
-
+        Dim values() As String = ReadParts(member)
+        Return New Rectangle(Integer.Parse(values(0), culture), Integer.Parse(values(1), culture), Integer.Parse(values(2), culture), Integer.Parse(values(3), culture))
     End Function
 
     Public Overrides Function ReadBooleanSet(ByVal member As String) As System.Collections.Generic.IEnumerable(Of Boolean)
-
+        Return ReadSet(Of Boolean)(member, AddressOf ReadBoolean)
     End Function
 
     Public Overrides Function ReadVector2(ByVal member As String) As Microsoft.Xna.Framework.Vector2
-
+        Dim v() As Single = ReadSingles(member)
+        Return New Vector2(v(0), v(1))
     End Function
 
     Public Overrides Function ReadVector3(ByVal member As String) As Microsoft.Xna.Framework.Vector3
-
+        Dim v() As Single = ReadSingles(member)
+        Return New Vector3(v(0), v(1), v(2))
     End Function
 
     Public Overrides Function ReadVector4(ByVal member As String) As Microsoft.Xna.Framework.Vector4
-
+        Dim v() As Single = ReadSingles(member)
+        Return New Vector4(v(0), v(1), v(2), v(3))
     End Function
     ''' <summary>
     ''' The member element must exist and its first node must be an element. A value written as
@@ -447,23 +509,23 @@ Public Class XmlContext
     End Function
 
     Public Overrides Function ReadBoundingBoxSet(ByVal member As String) As System.Collections.Generic.IEnumerable(Of Microsoft.Xna.Framework.BoundingBox)
-
+        Return ReadSet(Of Microsoft.Xna.Framework.BoundingBox)(member, AddressOf ReadBoundingBox)
     End Function
 
     Public Overrides Function ReadBoundingSphereSet(ByVal member As String) As System.Collections.Generic.IEnumerable(Of Microsoft.Xna.Framework.BoundingSphere)
-
+        Return ReadSet(Of Microsoft.Xna.Framework.BoundingSphere)(member, AddressOf ReadBoundingSphere)
     End Function
 
     Public Overrides Function ReadColorSet(ByVal member As String) As System.Collections.Generic.IEnumerable(Of Microsoft.Xna.Framework.Graphics.Color)
-
+        Return ReadSet(Of Microsoft.Xna.Framework.Graphics.Color)(member, AddressOf ReadColor)
     End Function
 
     Public Overrides Function ReadDoubleSet(ByVal member As String) As System.Collections.Generic.IEnumerable(Of Double)
-
+        Return ReadSet(Of Double)(member, AddressOf ReadDouble)
     End Function
 
     Public Overrides Function ReadIntegerSet(ByVal member As String) As System.Collections.Generic.IEnumerable(Of Integer)
-
+        Return ReadSet(Of Integer)(member, AddressOf ReadInteger)
     End Function
 
     Public Overrides Function ReadIPersistableSet(ByVal member As String) As System.Collections.Generic.IEnumerable(Of Core.IPersistable)
@@ -486,44 +548,44 @@ Public Class XmlContext
     End Function
 
     Public Overrides Function ReadLongSet(ByVal member As String) As System.Collections.Generic.IEnumerable(Of Long)
-
+        Return ReadSet(Of Long)(member, AddressOf ReadLong)
     End Function
 
     Public Overrides Function ReadMatrixSet(ByVal member As String) As System.Collections.Generic.IEnumerable(Of Microsoft.Xna.Framework.Matrix)
-
+        Return ReadSet(Of Microsoft.Xna.Framework.Matrix)(member, AddressOf ReadMatrix)
     End Function
 
     Public Overrides Function ReadPlaneSet(ByVal member As String) As System.Collections.Generic.IEnumerable(Of Microsoft.Xna.Framework.Plane)
-
+        Return ReadSet(Of Microsoft.Xna.Framework.Plane)(member, AddressOf ReadPlane)
     End Function
 
     Public Overrides Function ReadPointSet(ByVal member As String) As System.Collections.Generic.IEnumerable(Of Microsoft.Xna.Framework.Point)
-
+        Return ReadSet(Of Microsoft.Xna.Framework.Point)(member, AddressOf ReadPoint)
     End Function
 
     Public Overrides Function ReadRectangleSet(ByVal member As String) As System.Collections.Generic.IEnumerable(Of Microsoft.Xna.Framework.Rectangle)
-
+        Return ReadSet(Of Microsoft.Xna.Framework.Rectangle)(member, AddressOf ReadRectangle)
     End Function
     Public Overrides Function ReadSingleSet(ByVal member As String) As System.Collections.Generic.IEnumerable(Of Single)
-
+        Return ReadSet(Of Single)(member, AddressOf ReadSingle)
     End Function
     Public Overrides Function ReadStringSet(ByVal member As String) As System.Collections.Generic.IEnumerable(Of String)
-
+        Return ReadSet(Of String)(member, AddressOf ReadString)
     End Function
     Public Overrides Function ReadVector2Set(ByVal member As String) As System.Collections.Generic.IEnumerable(Of Microsoft.Xna.Framework.Vector2)
-
+        Return ReadSet(Of Microsoft.Xna.Framework.Vector2)(member, AddressOf ReadVector2)
     End Function
 
     Public Overrides Function ReadVector3Set(ByVal member As String) As System.Collections.Generic.IEnumerable(Of Microsoft.Xna.Framework.Vector3)
-
+        Return ReadSet(Of Microsoft.Xna.Framework.Vector3)(member, AddressOf ReadVector3)
     End Function
 
     Public Overrides Function ReadVector4Set(ByVal member As String) As System.Collections.Generic.IEnumerable(Of Microsoft.Xna.Framework.Vector4)
-
+        Return ReadSet(Of Microsoft.Xna.Framework.Vector4)(member, AddressOf ReadVector4)
     End Function
 
     Public Overrides Function ReadXElement(ByVal member As String) As System.Xml.Linq.XElement
-        Return Nothing
+        Return currentElement.Element(member).FirstNode
     End Function
 
 #End Region

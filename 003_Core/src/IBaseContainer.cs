@@ -12,6 +12,7 @@ namespace Core
         void RemoveComponent(IBaseComponent comp);
         void RemoveComponent(string name);
         void Clear();
+        void InitializeComponents();
         IEnumerable<IBaseComponent> Components { get; }
         IBaseComponent this[int index] { get; }
     }

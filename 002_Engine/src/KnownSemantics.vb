@@ -1,0 +1,6 @@
+''' <summary>
+''' The shader value semantics that a DrawContext gives.
+''' </summary>
+Public Enum KnownSemantics
+	WorldViewProjection
+End Enum

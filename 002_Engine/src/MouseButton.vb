@@ -1,0 +1,5 @@
+Public Enum MouseButton
+	Left
+	Middle
+	Right
+End Enum

@@ -1,0 +1,23 @@
+Imports Microsoft.Xna.Framework.Input
+Imports Xunit
+
+Public Class KeySourceTests
+
+	<Fact>
+	Public Sub HeldKeyGrowsItsMapFromTheSecondReadAndStopsWhenReleased()
+		Dim source As New Engine.KeySource
+		source.Maps.Add(New Engine.keyMap With {.key = Keys.A, .Speed = 0.5F})
+		source.Maps.Add(New Engine.keyMap With {.key = Keys.D, .Speed = 2.0F})
+
+		Keyboard.SetState(New KeyboardState(Keys.A))
+		Dim reads As New List(Of Single)
+		For i = 1 To 4
+			reads.Add(source.GetValue())
+		Next
+		Assert.Equal(New Single() {0F, 0.5F, 1.0F, 1.5F}, reads)
+
+		Keyboard.SetState(New KeyboardState())
+		Assert.Equal(1.5F, source.GetValue())
+		Assert.Equal(1.5F, source.GetValue())
+	End Sub
+End Class

@@ -1,0 +1,9 @@
+namespace Core
+{
+    /// <summary>
+    /// A component that an IBaseContainer holds.
+    /// </summary>
+    public interface IBaseComponent
+    {
+    }
+}
