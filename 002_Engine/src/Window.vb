@@ -105,7 +105,7 @@ Partial Public Class Window
 		Dim comp As Core.IBaseComponent = Nothing
 		If _names.TryGetValue(name, comp) Then
 			_names.Remove(name)
-			_components.Remove(comp)
+			RemoveComponent(comp)
 		End If
 	End Sub
 
