@@ -67,9 +67,9 @@ Module Program
 		Console.WriteLine("  matViewProjection rows: ({0} {1} {2} {3}) ({4} {5} {6} {7}) ({8} {9} {10} {11}) ({12} {13} {14} {15})",
 			m.M11, m.M12, m.M13, m.M14, m.M21, m.M22, m.M23, m.M24, m.M31, m.M32, m.M33, m.M34, m.M41, m.M42, m.M43, m.M44)
 
-		Console.WriteLine("4. KeySource: W held, Speed 0.5")
+		Console.WriteLine("4. KeySource: W held, Speed 0.5, maxValue 1")
 		Dim throttle As New Engine.KeySource
-		throttle.Maps.Add(New Engine.keyMap With {.key = Keys.W, .Speed = 0.5F})
+		throttle.Maps.Add(New Engine.keyMap With {.key = Keys.W, .Speed = 0.5F, .maxValue = 1.0F})
 		Keyboard.SetState(New KeyboardState(Keys.W))
 		For frame = 1 To 4
 			Console.WriteLine("  frame {0}: {1}", frame, throttle.GetValue())

@@ -41,10 +41,10 @@ Public Class KeySource
 	End Function
 
 	Private Sub UpdateMap(map As keyMap)
-		' A map grows only while its key was down on both this call and the previous one. With
-		' Speed 0.5, three held calls after the press give 1.5.
+		' A map grows only while its key was down on both this call and the previous one, and
+		' stays within minValue and maxValue. With Speed 0.5 and maxValue 1, held calls give 0.5, 1, 1.
 		If (_previousKeyState.IsKeyDown(map.key) And _currentKeyState.IsKeyDown(map.key)) Then
-			map.current += map.Speed
+			map.current = Math.Min(Math.Max(map.current + map.Speed, map.minValue), map.maxValue)
 		End If
 	End Sub
 

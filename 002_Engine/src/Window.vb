@@ -22,15 +22,12 @@ Partial Public Class Window
 			' Clear the flag on the outgoing root first, so only the current root is ever marked
 			' as the root container.
 			If Me._root IsNot Nothing Then _root._isRootContainer = False
+			_components.Remove(_root)
 			Me._root = value
 			If Me._root IsNot Nothing Then _root._isRootContainer = True
-			' An empty list gets the root appended; otherwise slot 0 is overwritten, replacing
-			' whatever component was stored there.
-			If Me._components.Count = 0 Then
-				AddComponent(_root)
-			Else
-				Me._components(0) = _root
-			End If
+			' The outgoing root leaves the list and the new one is inserted at slot 0, so the other
+			' components stay and no empty entry is stored.
+			If Me._root IsNot Nothing Then _components.Insert(0, _root)
 		End Set
 	End Property
 
@@ -84,8 +81,8 @@ Partial Public Class Window
 	End Sub
 
 	Public Sub Clear() Implements Core.IBaseContainer.Clear
-		' The list is emptied before the root is reset, so the Root setter adds nothing, because
-		' AddComponent ignores Nothing.
+		' The list is emptied before the root is reset, so the Root setter has nothing to remove
+		' and, given Nothing, inserts nothing.
 		_components.Clear()
 		_names.Clear()
 		Me.Root = Nothing

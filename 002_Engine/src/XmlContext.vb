@@ -304,9 +304,9 @@ Public Class XmlContext
     End Property
 
     Private Sub OnTypeChange()
-        ' Type full names become XML element names, so they must be valid XML names. A nested
-        ' type's "+" is not allowed in an element name.
-        CurrentElement.Name = CurrentType.FullName
+        ' Type full names become XML element names. Characters not allowed in a name, such as a
+        ' nested type's "+", are encoded here and decoded again by FindType.
+        CurrentElement.Name = System.Xml.XmlConvert.EncodeLocalName(CurrentType.FullName)
         CurrentElement.SetAttributeValue("TypeID", CurrentType.GUID.ToString)
     End Sub
 
@@ -373,7 +373,7 @@ Public Class XmlContext
     Private Function FindType(ByVal fullName As String) As Type
         ' An element name with no registered type throws KeyNotFoundException, for example a child
         ' still named "Persistable".
-        Return types(fullName)
+        Return types(System.Xml.XmlConvert.DecodeName(fullName))
     End Function
 
 #End Region

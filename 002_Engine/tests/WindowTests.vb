@@ -53,4 +53,17 @@ Public Class WindowTests
 		Assert.Equal(2, window.Components.Count)
 		Assert.Same(other, window(1))
 	End Sub
+
+	<Fact>
+	Public Sub SettingTheRootKeepsComponentsAddedBeforeItAndClearingItStoresNoEmptyEntry()
+		Dim window As New Engine.Window
+		Dim other As New CountingControl
+		window.AddComponent(other)
+		Dim root As New Engine.ControlContainer
+		window.Root = root
+
+		Assert.Equal({root, other}, window.Components)
+		window.Root = Nothing
+		Assert.Equal({other}, window.Components)
+	End Sub
 End Class

@@ -48,6 +48,10 @@ End Class
 
 Public Class XmlContextTests
 
+	Public Class NestedHolder
+		Inherits Holder
+	End Class
+
 	<Fact>
 	Public Sub ObjectGraphRoundTrips()
 		Dim saved As New Holder With {
@@ -60,7 +64,7 @@ Public Class XmlContextTests
 			.Weights = New List(Of Single) From {0.25F, -1, 8},
 			.Extra = <note kind="a"><b/></note>}
 		saved.Items.Add(New Holder With {.Name = "first"})
-		saved.Items.Add(New Holder With {.Name = "second"})
+		saved.Items.Add(New NestedHolder With {.Name = "second"})
 		Dim root As New XElement("Root")
 		saved.Save(New Engine.XmlContext(root))
 
@@ -71,6 +75,7 @@ Public Class XmlContextTests
 
 		Assert.Equal("nested", loaded.Child.Name)
 		Assert.Equal({"first", "second"}, loaded.Items.Cast(Of Holder).Select(Function(h) h.Name))
+		Assert.IsType(Of NestedHolder)(loaded.Items(1))
 		Assert.Equal(saved.Position, loaded.Position)
 		Assert.Equal(saved.Transform, loaded.Transform)
 		Assert.Equal(saved.Bounds, loaded.Bounds)
