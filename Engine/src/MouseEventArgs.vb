@@ -39,8 +39,7 @@ Public Class MouseEventArgs
 
 	''' <summary>Позиция относительно указанного контейнера</summary>
 	Public Function GetPosition(relativeTo As Control) As Vector2
-		Dim r As New Vector2
-		Return r
+		Return New Vector2
 	End Function
 
 End Class

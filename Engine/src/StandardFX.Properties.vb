@@ -72,8 +72,7 @@ Partial Public Class StandardFX
     ''' </summary>
     Public Property AmnbientColor() As Color
         Get
-            Dim Result As New Color(_k_a.GetValueVector4())
-            Return Result
+            Return New Color(_k_a.GetValueVector4())
         End Get
         Set(ByVal value As Color)
             _k_a.SetValue(value.ToVector4())
@@ -82,8 +81,7 @@ Partial Public Class StandardFX
 
     Public Property DiffuseColor() As Color
         Get
-            Dim Result As New Color(_k_d.GetValueVector4())
-            Return Result
+            Return New Color(_k_d.GetValueVector4())
         End Get
         Set(ByVal value As Color)
             _k_d.SetValue(value.ToVector4())
@@ -92,8 +90,7 @@ Partial Public Class StandardFX
 
     Public Property SpecularColor() As Color
         Get
-            Dim Result As New Color(_k_s.GetValueVector4())
-            Return Result
+            Return New Color(_k_s.GetValueVector4())
         End Get
         Set(ByVal value As Color)
             _k_s.SetValue(value.ToVector4())
@@ -102,8 +99,7 @@ Partial Public Class StandardFX
 
     Public Property SpecularPower() As Int32
         Get
-            Dim Result As Int32 = _n.GetValueInt32
-            Return Result
+            Return _n.GetValueInt32
         End Get
         Set(ByVal value As Int32)
             _n.SetValue(value)
@@ -112,8 +108,7 @@ Partial Public Class StandardFX
 
     Public Property UseAlphaVertex() As Boolean
         Get
-            Dim Result As Boolean = _g_AlphaVertex.GetValueBoolean
-            Return Result
+            Return _g_AlphaVertex.GetValueBoolean
         End Get
         Set(ByVal value As Boolean)
             _g_AlphaVertex.SetValue(value)
@@ -122,8 +117,7 @@ Partial Public Class StandardFX
 
     Public Property AddVertexColor() As Boolean
         Get
-            Dim Result As Boolean = _g_AddVertexColor.GetValueBoolean
-            Return Result
+            Return _g_AddVertexColor.GetValueBoolean
         End Get
         Set(ByVal value As Boolean)
             _g_AddVertexColor.SetValue(value)
@@ -132,8 +126,7 @@ Partial Public Class StandardFX
 
     Public Property UseParallax() As Boolean
         Get
-            Dim Result As Boolean = _g_UseParallax.GetValueBoolean
-            Return Result
+            Return _g_UseParallax.GetValueBoolean
         End Get
         Set(ByVal value As Boolean)
             _g_UseParallax.SetValue(value)
@@ -142,8 +135,7 @@ Partial Public Class StandardFX
 
     Public Property BumpScale() As Single
         Get
-            Dim Result As Single = _g_BumpScale.GetValueSingle
-            Return Result
+            Return _g_BumpScale.GetValueSingle
         End Get
         Set(ByVal value As Single)
             _g_BumpScale.SetValue(value)
@@ -152,8 +144,7 @@ Partial Public Class StandardFX
 
     Public Property ParallaxScale() As Single
         Get
-            Dim Result As Single = _g_ParallaxScale.GetValueSingle
-            Return Result
+            Return _g_ParallaxScale.GetValueSingle
         End Get
         Set(ByVal value As Single)
             _g_ParallaxScale.SetValue(value)
@@ -162,8 +153,7 @@ Partial Public Class StandardFX
 
     Public Property ParallaxBias() As Single
         Get
-            Dim Result As Single = _g_ParallaxBias.GetValueSingle
-            Return Result
+            Return _g_ParallaxBias.GetValueSingle
         End Get
         Set(ByVal value As Single)
             _g_ParallaxBias.SetValue(value)
@@ -178,8 +168,7 @@ Partial Public Class StandardFX
     ''' </summary>
     Public Property AmbientTexture() As Texture2D
         Get
-            Dim Result As Texture2D = _g_AmbientOccTexture.GetValueTexture2D
-            Return Result
+            Return _g_AmbientOccTexture.GetValueTexture2D
         End Get
         Set(ByVal value As Texture2D)
             _g_AmbientOccTexture.SetValue(value)
@@ -196,8 +185,7 @@ Partial Public Class StandardFX
     ''' </summary>
     Public Property TopTexture() As Texture2D
         Get
-            Dim Result As Texture2D = _g_TopTexture.GetValueTexture2D
-            Return Result
+            Return _g_TopTexture.GetValueTexture2D
         End Get
         Set(ByVal value As Texture2D)
             _g_TopTexture.SetValue(value)
@@ -214,8 +202,7 @@ Partial Public Class StandardFX
     ''' </summary>
     Public Property BottomTexture() As Texture2D
         Get
-            Dim Result As Texture2D = _g_BottomTexture.GetValueTexture2D
-            Return Result
+            Return _g_BottomTexture.GetValueTexture2D
         End Get
         Set(ByVal value As Texture2D)
             _g_BottomTexture.SetValue(value)
@@ -232,8 +219,7 @@ Partial Public Class StandardFX
     ''' </summary>
     Public Property SpecularTexture() As Texture2D
         Get
-            Dim Result As Texture2D = _g_SpecularTexture.GetValueTexture2D
-            Return Result
+            Return _g_SpecularTexture.GetValueTexture2D
         End Get
         Set(ByVal value As Texture2D)
             _g_SpecularTexture.SetValue(value)
@@ -251,8 +237,7 @@ Partial Public Class StandardFX
     ''' </summary>
     Public Property NormalTexture() As Texture2D
         Get
-            Dim Result As Texture2D = _g_NormalTexture.GetValueTexture2D
-            Return Result
+            Return _g_NormalTexture.GetValueTexture2D
         End Get
         Set(ByVal value As Texture2D)
             _g_NormalTexture.SetValue(value)
@@ -270,8 +255,7 @@ Partial Public Class StandardFX
     ''' </summary>
     Public Property ReflectionTexture() As Texture2D
         Get
-            Dim Result As Texture2D = _g_ReflectionTexture.GetValueTexture2D
-            Return Result
+            Return _g_ReflectionTexture.GetValueTexture2D
         End Get
         Set(ByVal value As Texture2D)
             _g_ReflectionTexture.SetValue(value)
@@ -285,8 +269,7 @@ Partial Public Class StandardFX
 
     Public Property ReflectAmount() As Single
         Get
-            Dim Result As Single = _g_ReflectAmount.GetValueSingle
-            Return Result
+            Return _g_ReflectAmount.GetValueSingle
         End Get
         Set(ByVal value As Single)
             _g_ReflectAmount.SetValue(value)
@@ -300,8 +283,7 @@ Partial Public Class StandardFX
         Get
             ' The cast does not check the range, so an integer that matches no DiffuseMapBlending
             ' member comes back as an unnamed enum value instead of failing.
-            Dim Result As DiffuseMapBlending = CType(_blending.GetValueInt32, DiffuseMapBlending)
-            Return Result
+            Return CType(_blending.GetValueInt32, DiffuseMapBlending)
         End Get
         Set(ByVal value As DiffuseMapBlending)
             _blending.SetValue(CInt(value))
